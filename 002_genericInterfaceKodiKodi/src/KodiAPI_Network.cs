@@ -75,7 +75,7 @@ namespace generic.Interface.Kodi.Kodi
 
         public void Dispose()
         {
-            
+            _socket?.Close();
         }
 
         public async Task ConnectAsync(string hostName, int port)
