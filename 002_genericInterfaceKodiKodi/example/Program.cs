@@ -27,7 +27,7 @@ static class Program
                 using (var response = services.GetResponse(request).Result)
                     Console.WriteLine("Reply: " + new StreamReader(response.GetResponseStream()).ReadToEnd());
                 var buffer = new byte[4096];
-                Console.WriteLine("Notification: " + Encoding.UTF8.GetString(buffer, 0, socket.GetInputStream().Read(buffer, 0, 4096)));
+                Console.WriteLine("Notification: " + Encoding.UTF8.GetString(buffer, 0, socket.GetInputStream().Read(buffer, 0, buffer.Length)));
             }
             return 0;
         }

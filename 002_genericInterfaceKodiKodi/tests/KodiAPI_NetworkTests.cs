@@ -65,10 +65,10 @@ public class KodiAPI_NetworkTests
         var server = (await accepted).GetStream();
         server.Write(new byte[] { 1, 2, 3 }, 0, 3);
         var buffer = new byte[8];
-        Assert.Equal(new byte[] { 1, 2, 3 }, buffer.Take(socket.GetInputStream().Read(buffer, 0, 8)));
+        Assert.Equal(new byte[] { 1, 2, 3 }, buffer.Take(socket.GetInputStream().Read(buffer, 0, buffer.Length)));
         socket.Dispose();
         server.ReadTimeout = 5000;
-        Assert.Equal(0, server.Read(buffer, 0, 8));
+        Assert.Equal(0, server.Read(buffer, 0, buffer.Length));
         tcp.Stop();
 
         await Assert.ThrowsAsync<SocketException>(() => services.SocketFactory.GetSocket().ConnectAsync("127.0.0.1", FreePort()));
